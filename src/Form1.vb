@@ -27,7 +27,7 @@ Public Class Form1
                     dr = ds.Tables(0).Rows(0)
                     res = dr(2)      ' Die ResultateDatei der SB ist in 2. Spalte
 
-                    l = UBound(res)
+                    l = UBound(res) + 1
                     fstr = New System.IO.FileStream(xml_file, IO.FileMode.OpenOrCreate, IO.FileAccess.Write)
                     fstr.Write(res, 0, CInt(l))
                     fstr.Close()
