@@ -39,6 +39,7 @@ Public Class Form1
             Catch ex As Exception
                 MsgBox(ex.Message)
             Finally
+                If Not fstr Is Nothing Then fstr.Close()
                 System.IO.File.Delete(xml_file)
             End Try
 
@@ -123,12 +124,15 @@ Public Class Form1
                 Dim ds As New DataSet
                 cn.ConnectionString = ComboBox1.Text
                 cn.Open()
-                da.Fill(ds, "Dok")
-                If ds.Tables(0).Rows.Count = 0 Then
-                    s = s & vbCrLf & dtkomplett.Rows(i).Item("Partnernr").ToString & ": " & dtkomplett.Rows(i).Item("Dokumentid").ToString
-                    WriteLine(2, dtkomplett.Rows(i).Item("Partnernr").ToString & ": " & dtkomplett.Rows(i).Item("Dokumentid").ToString)
-                End If
-                cn.Close()
+                Try
+                    da.Fill(ds, "Dok")
+                    If ds.Tables(0).Rows.Count = 0 Then
+                        s = s & vbCrLf & dtkomplett.Rows(i).Item("Partnernr").ToString & ": " & dtkomplett.Rows(i).Item("Dokumentid").ToString
+                        WriteLine(2, dtkomplett.Rows(i).Item("Partnernr").ToString & ": " & dtkomplett.Rows(i).Item("Dokumentid").ToString)
+                    End If
+                Finally
+                    cn.Close()
+                End Try
                 cn = Nothing
                 cb = Nothing
                 ds = Nothing
