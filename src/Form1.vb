@@ -109,14 +109,11 @@ Public Class Form1
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         FileOpen(2, TextBox3.Text, OpenMode.Output)
         Try
-            Dim dtkomplett As New DataTable
-            dtkomplett = C1TrueDBGrid1.DataSource
+            Dim dtkomplett As DataTable = C1TrueDBGrid1.DataSource
             Cursor = Cursors.WaitCursor
-            Dim dt As New DataTable
             Dim s As String = "Folgende Dokumente sind nicht im EDOKA:"
             WriteLine(2, s)
             For i As Integer = 0 To dtkomplett.Rows.Count - 1
-                dt.Rows.Clear()
                 Dim cn As SqlConnection = New SqlConnection
                 Dim da As SqlDataAdapter = New SqlDataAdapter("select nrpar00 as partnernr, dokumentid from dokument where dokumentid=@dokumentid", cn)
                 da.SelectCommand.Parameters.AddWithValue("@dokumentid", dtkomplett.Rows(i).Item("Dokumentid").ToString)
